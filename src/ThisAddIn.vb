@@ -15,6 +15,7 @@ Partial Public Class ThisAddIn
     Private WithEvents myOlExp As Outlook.Explorer
 
     Private CurrentRule As Rule = Nothing 'the rule that is being acted on
+    Private bNoAction As Boolean = False 'QuickFiler disabled for the rest of this session
 
     Private Sub ThisAddIn_Startup(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Startup
 

@@ -3,7 +3,6 @@ Imports System.IO
 Public Class Rules
     Inherits System.Collections.CollectionBase
     Public PathRulesFile As String
-    Private RulesList As New List(Of Rule)
     Private DirInfoRulesFile As DirectoryInfo
 
     ''' <summary>
@@ -21,12 +20,12 @@ Public Class Rules
     End Sub
 
     Public Sub Add(ByVal aRule As Rule)
-        RulesList.Add(aRule)
+        InnerList.Add(aRule)
         WriteRuleToFile(aRule)
     End Sub
 
     Public Function GetRule(ByVal aSenderSearchString As String) As Rule
-        For Each r As Rule In RulesList
+        For Each r As Rule In InnerList
             If r.SenderSearchString = aSenderSearchString Then
                 Return r
             End If
@@ -39,7 +38,7 @@ Public Class Rules
     ''' matches every sender.
     ''' </summary>
     Public Function FindRule(ByVal aSenderName As String) As Rule
-        For Each r As Rule In RulesList
+        For Each r As Rule In InnerList
             If InStr(aSenderName, r.SenderSearchString) Then
                 Return r
             End If
@@ -55,7 +54,7 @@ Public Class Rules
         Dim rule As Rule = GetRule(aSenderSearchString)
         If rule IsNot Nothing Then
             RemoveRuleFromFile(rule)
-            RulesList.Remove(rule)
+            InnerList.Remove(rule)
         End If
     End Sub
 
@@ -65,12 +64,12 @@ Public Class Rules
     Public Sub IgnoreRuleThisSession(ByVal aSenderSearchString As String)
         Dim rule As Rule = GetRule(aSenderSearchString)
         If rule IsNot Nothing Then
-            RulesList.Remove(rule)
+            InnerList.Remove(rule)
         End If
     End Sub
     Default Public ReadOnly Property Item(ByVal index As Integer) As Rule
         Get
-            Return CType(RulesList(index), Rule)
+            Return CType(InnerList(index), Rule)
         End Get
     End Property
     ''' <summary>
@@ -78,25 +77,27 @@ Public Class Rules
     ''' skipped. A third field that is not a Boolean stops reading and skips the sort.
     ''' </summary>
     Public Sub Load(ByVal PathRulesFile As String, Optional ByRef ErrInfo As String = "")
+        Dim sr As StreamReader = Nothing
         Try
-            Dim sr As New StreamReader(PathRulesFile)
+            sr = New StreamReader(PathRulesFile)
             While Not sr.EndOfStream
                 Dim line As String = sr.ReadLine
                 If Left(Trim(line), 1) = ";" Then Continue While ' ignore remarks
                 Dim ar As Array = Split(line, "|")
                 If ar.Length = 3 Then
                     Dim r As New Rule(ar(0), ar(1), ar(2))
-                    Me.Add(r)
+                    InnerList.Add(r)
                 End If
             End While
 
             ' Sorting descending puts "Anna" before "Ann", so FindRule tests longer texts that
             ' share a prefix first.
-            RulesList.Sort(Function(x, y) x.SenderSearchString.CompareTo(y.SenderSearchString))
-            RulesList.Reverse()
+            InnerList.Sort(Comparer(Of Rule).Create(Function(x, y) x.SenderSearchString.CompareTo(y.SenderSearchString)))
+            InnerList.Reverse()
             sr.Close()
         Catch ex As Exception
             ErrInfo = ex.Message
+            If sr IsNot Nothing Then sr.Close()
         End Try
     End Sub
 
@@ -115,7 +116,7 @@ Public Class Rules
             writer.WriteLine(line)
             writer.Close()
         Catch ex As Exception
-            Dim ErrInfo As String = ex.Message
+            MsgBox("QuickFiler could not save the rule in " & PathRulesFile & ": " & ex.Message)
         End Try
     End Sub
 
@@ -134,7 +135,7 @@ Public Class Rules
             Next line
             File.WriteAllLines(PathRulesFile, lines.ToArray())
         Catch ex As Exception
-            Dim ErrInfo As String = ex.Message
+            MsgBox("QuickFiler could not delete the rule from " & PathRulesFile & ": " & ex.Message)
         End Try
     End Sub
 

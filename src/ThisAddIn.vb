@@ -53,8 +53,7 @@ Partial Public Class ThisAddIn
 
         ' Only the first pasted item's sender is checked. If a rule already matches that sender,
         ' no dialog is shown.
-        CurrentRule = colRules.FindRule(ClipboardContent.Item(1).SenderName)
-        If CurrentRule IsNot Nothing Then Exit Sub 'rule already exists
+        If colRules.FindRule(ClipboardContent.Item(1).SenderName) IsNot Nothing Then Exit Sub 'rule already exists
 
         'identify if a new rule is required
         dlgCreateRule = New DialogCreateRule
@@ -79,6 +78,7 @@ Partial Public Class ThisAddIn
             End If
 
         End With
+        dlgCreateRule.Dispose()
 
     End Sub
 
@@ -154,6 +154,7 @@ Partial Public Class ThisAddIn
                                 End If
                             End If
                         End With
+                        dlgExistingRule.Dispose()
                     Catch
                         ' Errors -347864822 and 0 are swallowed silently. Any other error is shown
                         ' to the user, and the move is abandoned.

@@ -33,18 +33,23 @@ Public Class ThisAddInTests
     End Function
 
     ''' <summary>
-    ''' Does the user's action. A dialog that it brings up is answered by the steps, each a control to click or
-    ''' "name=text" to type; with no steps it is closed. Returns the dialog's name and texts, or Nothing.
+    ''' Does the user's action. The first dialog that it brings up is answered by the steps, each a control to click
+    ''' or "name=text" to type; with no steps it is closed, as is any later one. Returns the dialogs' kinds and texts,
+    ''' joined by " then ", or Nothing.
     ''' </summary>
     Private Function Answer(ByVal Action As Action, ByVal ParamArray Steps As String()) As String
         Dim shown As String = Nothing
+        Dim answered As Form = Nothing
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
-                If System.Windows.Forms.Application.OpenForms.Count = 0 Then Return
-                timer.Stop()
-                Dim dialog As Form = System.Windows.Forms.Application.OpenForms(0)
-                shown = dialog.Name & String.Concat(From t In dialog.Controls.OfType(Of TextBox)() Select " " & t.Text)
+                Dim forms As FormCollection = System.Windows.Forms.Application.OpenForms
+                If forms.Count = 0 OrElse forms(forms.Count - 1) Is answered Then Return
+                Dim dialog As Form = forms(forms.Count - 1)
+                shown &= If(answered Is Nothing, "", " then ") & dialog.GetType().Name &
+                    String.Concat(From t In dialog.Controls.OfType(Of TextBox)() Select " " & t.Text)
+                If answered IsNot Nothing Then dialog.Close() : Return
+                answered = dialog
                 If Steps.Length = 0 Then dialog.Close()
                 For Each [step] As String In Steps
                     Dim parts As String() = Split([step], "=", 2)
@@ -88,6 +93,10 @@ Public Class ThisAddInTests
         Dim nextMail As Outlook.MailItem = Mail("Bob Jones")
         SelectMail(nextMail)
         Assert.True(nextMail.GetInspector.IsOpen)
+        Using lock As New FileStream(RulesFile, FileMode.Open, FileAccess.Read, FileShare.None)
+            shown = Answer(Sub() App.ActiveExplorer.PasteItem(Mail("Carl Berg"), Clients), "OK_Button")
+        End Using
+        Assert.EndsWith(" then MessageBoxForm", shown)
     End Sub
 
     <Fact>
@@ -127,6 +136,9 @@ Public Class ThisAddInTests
         SelectMail(m, "radioDeleteRule", "OK_Button")
         Assert.Null(SelectMail(m))
         Assert.Equal({"Bob|" & ClientsPath & "|False"}, File.ReadAllLines(RulesFile))
+        Using lock As New FileStream(RulesFile, FileMode.Open, FileAccess.Read, FileShare.None)
+            Assert.EndsWith(" then MessageBoxForm", SelectMail(Mail("Bob Jones"), "radioDeleteRule", "OK_Button"))
+        End Using
     End Sub
 
     <Fact>
@@ -174,6 +186,7 @@ Public Class ThisAddInTests
         Dim rules As New Rules
         Assert.Null(rules.FindRule("Smith;Bob"))
         Assert.Equal("Anna", rules.FindRule("Anna Smith").SenderSearchString)
+        Assert.Equal({"Anna", "Anna", "Ann"}, From r As Rule In rules Select r.SenderSearchString)
         rules.DeleteRule("Anna")
         Assert.Equal({";Bob|" & ClientsPath & "|False", "Bob|" & ClientsPath & "|False|x", "Ann|\\Mailbox\Other|False"},
                      File.ReadAllLines(RulesFile))

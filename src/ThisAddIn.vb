@@ -186,7 +186,7 @@ Partial Public Class ThisAddIn
 
         If Left(strFolderPath, 2) = "\\" Then strFolderPath = Mid(strFolderPath, 3)
         strFolderPath = Replace(strFolderPath, "/", "\")
-        strFolderPath = Replace(strFolderPath, Chr(34), "")
+        strFolderPath = Replace(strFolderPath, ControlChars.Quote, "")
 
         Dim astrFolders() As String
         astrFolders = Split(strFolderPath, "\")

@@ -19,7 +19,6 @@ Partial Public Class ThisAddIn
 
     Private Sub ThisAddIn_Startup(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Startup
 
-        ' Rules live only for this session's colRules collection.
         colRules = New Rules 'collection of rules for current Outlook session
 
     End Sub

@@ -50,10 +50,10 @@ Public Module Host
                     Case "goto"
                         explorer.CurrentFolder = FolderAt(root, rest)
                     Case "select"
-                        explorer.SelectItems(Array.ConvertAll(Split(rest), Function(n) CObj(explorer.CurrentFolder.Items(CInt(n) - 1))))
+                        explorer.SelectItems(Array.ConvertAll(Split(rest), Function(n) explorer.CurrentFolder.Items(CInt(n) - 1)))
                     Case "paste"
-                        Dim args2 As String() = Split(rest, " ", 2)
-                        explorer.PasteItem(explorer.CurrentFolder.Items(CInt(args2(0)) - 1), FolderAt(root, args2(1)))
+                        Dim numberAndPath As String() = Split(rest, " ", 2)
+                        explorer.PasteItem(explorer.CurrentFolder.Items(CInt(numberAndPath(0)) - 1), FolderAt(root, numberAndPath(1)))
                     Case "activate"
                         explorer.ActivateWindow()
                     Case "list"
